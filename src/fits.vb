@@ -238,6 +238,40 @@ Public Class FiTS
         ' Reset after either action so a later tick or close starts from the idle state.
         onmenudestroyed = 0
     End Sub
+    ' Clicks choose Play or Istruzioni on the menu, shoot while playing, and save or drop the
+    ' score on game over.
+    Private Sub gamebox_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If screen = 1 And DestroyMenu.Enabled = False Then
+            If New RectangleF(New PointF(450, 250), playbtnsize).Contains(e.Location) Then
+                onmenudestroyed = 1
+                DestroyMenu.Enabled = True
+            ElseIf New RectangleF(New PointF(475, 425), infobtnsize).Contains(e.Location) Then
+                MessageBox.Show("Muovi l'aereo con il mouse e clicca per sparare (al massimo 10 proiettili in volo). Ogni missile abbattuto vale 15 punti, ogni missile che colpisce l'aereo toglie una vita. Prendi i cuori per avere una vita in più. Premi P per la pausa.", "Istruzioni", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        ElseIf screen = 2 Then
+            If fires.Count < 10 Then
+                fires.Add(New Point(lastpos.X + My.Resources.plane.Width, lastpos.Y + My.Resources.plane.Height \ 2))
+                snd = 2
+            End If
+        ElseIf screen = -1 Then
+            ' "OK" and "Annulla" are measured with the font that lose() draws them with.
+            Dim g As Graphics = Graphics.FromImage(gamebox.Image)
+            Dim okbtnsize As SizeF = g.MeasureString("OK", New Font(FFF_tusj.Families(0), 25))
+            Dim cancelbtnsize As SizeF = g.MeasureString("Annulla", New Font(FFF_tusj.Families(0), 25))
+            g.Dispose()
+            If New RectangleF(New PointF(10, 500), okbtnsize).Contains(e.Location) Then
+                scores.Add(New giocatore(nome, score))
+                scores.Sort()
+                Dim f As System.Runtime.Serialization.IFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                Dim s As System.IO.Stream = New System.IO.FileStream(My.Computer.FileSystem.CurrentDirectory & "\scores.dat", IO.FileMode.Create)
+                f.Serialize(s, scores)
+                s.Close()
+                CreateMenu()
+            ElseIf New RectangleF(New PointF(640, 500), cancelbtnsize).Contains(e.Location) Then
+                CreateMenu()
+            End If
+        End If
+    End Sub
 #End Region
 #Region "Game"
     ''' <summary>
@@ -344,6 +378,24 @@ Public Class FiTS
         g.Dispose()
         Return elements
     End Function
+    ' The plane follows the pointer while playing.
+    Private Sub gamebox_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If screen = 2 Then lastpos = e.Location
+    End Sub
+    ''' <summary>
+    ''' Adds a missile at the right edge at a random height and brings the next one sooner, down
+    ''' to one a second. Every 150 points a heart appears at a random place.
+    ''' </summary>
+    Private Sub add_missile()
+        missiles.Add(New Point(gamebox.Image.Width, rand.Next(gamebox.Image.Height - My.Resources.missile.Height)))
+        If addmissile.Interval > 1000 Then addmissile.Interval = addmissile.Interval - 200
+        If addlife = False And score - lastval >= 150 Then
+            lastval = score
+            lifepos = New Point(rand.Next(gamebox.Image.Width - My.Resources.heart.Width), rand.Next(gamebox.Image.Height - My.Resources.heart.Height))
+            addlife = True
+            snd = 4
+        End If
+    End Sub
 #End Region
 #Region "Collision"
     ''' <summary>
