@@ -9,6 +9,8 @@ Partial Class FiTS
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            Runtime.InteropServices.Marshal.FreeCoTaskMem(memFont)
+            memFont = IntPtr.Zero
         Finally
             MyBase.Dispose(disposing)
         End Try

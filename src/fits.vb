@@ -40,12 +40,13 @@ Public Class FiTS
     ''' lscreen holds the screen to return to after a pause.
     ''' </summary>
     Private screen, lscreen, destroymenuvalue, onmenudestroyed, lives, score, lastval, incrementN, snd As Integer
-    Private blink, lastisvisible, lastdestroy, movecloud, gunasnd, addlife As Boolean
+    Private blink, lastisvisible, lastdestroy, lastmissile, movecloud, gunasnd, addlife As Boolean
     Private lastpos, lifepos As Point ' Ultima posizione dell'aereo e posizione degli elementi
     Private playbtnsize, infobtnsize As SizeF 'Dimensione del testo play per la navigazione e informazioni
     Private missiles, fires As New List(Of Point)
     Private rand As New Random
     Private FFF_tusj As Drawing.Text.PrivateFontCollection
+    Private memFont As IntPtr ' Memoria del font privato, liberata in Dispose
     Private nome As String
     Private scores As New List(Of giocatore)
 #End Region
@@ -71,11 +72,10 @@ Public Class FiTS
         End If
         FFF_tusj = New Drawing.Text.PrivateFontCollection()
         ' AddMemoryFont takes an unmanaged pointer, so the font bytes are copied out of the
-        ' managed resource first.
-        Dim memFont As IntPtr = Runtime.InteropServices.Marshal.AllocCoTaskMem(My.Resources.font.Length)
+        ' managed resource first. The collection reads that memory for as long as it lives.
+        memFont = Runtime.InteropServices.Marshal.AllocCoTaskMem(My.Resources.font.Length)
         Runtime.InteropServices.Marshal.Copy(My.Resources.font, 0, memFont, My.Resources.font.Length)
         FFF_tusj.AddMemoryFont(memFont, My.Resources.font.Length)
-        Runtime.InteropServices.Marshal.FreeCoTaskMem(memFont)
         gamebox.Image = New Bitmap(gamebox.Width, gamebox.Height)
         ' Intervalli dei timers
         AnimateCloud.Interval = 100
@@ -94,7 +94,7 @@ Public Class FiTS
                 onmenudestroyed = 2
                 DestroyMenu.Enabled = True
             End If
-        ElseIf screen = 2 Then
+        ElseIf screen = 2 Or (screen = -3 And lscreen = 2) Then
             Dim response As DialogResult
             response = MessageBox.Show("Desidera davvero chiudere il gioco? La partita non sarà salvata", "Attenzione", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
             If response = Windows.Forms.DialogResult.No Then e.Cancel = True
@@ -117,7 +117,7 @@ Public Class FiTS
         If screen = 2 Then
             collision()
             draw_plane(lastpos, True)
-            If lives = 0 Then
+            If lives <= 0 Then
                 screen = -1
                 addmissile.Enabled = False
             End If
@@ -180,6 +180,7 @@ Public Class FiTS
         ' 10 minus the shots in flight: with 3 fires on screen this shows 7.
         og.DrawString(10 - fires.Count & " proiettili rimanenti", New Font(FFF_tusj.Families(0), 15), Brushes.Red, New Point(gamebox.Width - 225, gamebox.Height - 25))
         og.Flush()
+        og.Dispose()
         Return textarea
     End Function
     ' Inserimento in scores
@@ -199,6 +200,7 @@ Public Class FiTS
         Dim size As SizeF = og.MeasureString(nome, New Font(FFF_tusj.Families(0), 30))
         og.DrawString(nome, New Font(FFF_tusj.Families(0), 30), Brushes.LightBlue, New PointF((gamebox.Width - size.Width) / 2, (gamebox.Height - size.Height) / 2))
         og.Flush()
+        og.Dispose()
         Return textarea
     End Function
     Public Sub AnimateCloud_Tick() Handles AnimateCloud.Tick
@@ -211,6 +213,7 @@ Public Class FiTS
         og.DrawImage(img, New Rectangle(New Point(-1, 0), img.Size))
         og.DrawImage(img, New Rectangle(New Point(img.Width - 1, 0), img.Size))
         og.Dispose()
+        img.Dispose()
         Me.Refresh()
     End Sub
     Public Sub DestroyMenu_Tick() Handles DestroyMenu.Tick
@@ -221,6 +224,7 @@ Public Class FiTS
         og.Clear(Color.Transparent)
         og.DrawImage(snapshot, New Rectangle(New Point(0, 10), snapshot.Size))
         og.Dispose()
+        snapshot.Dispose()
         destroymenuvalue = destroymenuvalue - 10
         If destroymenuvalue < -10 Then
             destroymenuvalue = gamebox.Image.Height
@@ -305,15 +309,18 @@ Public Class FiTS
         End If
         ' Objects move only while playing. On game over they stay frozen behind the name-entry
         ' screen, and on other screens the layer is empty.
-        Dim objects As New Bitmap(gamebox.Image.Width, gamebox.Image.Height)
+        Dim objects As Bitmap
         If screen = 2 Then
             objects = moveobjects()
         ElseIf screen = -1 Then
             objects = moveobjects(False)
+        Else
+            objects = New Bitmap(gamebox.Image.Width, gamebox.Image.Height)
         End If
         g.DrawImage(objects, New Rectangle(New Point(0, 0), objects.Size))
+        objects.Dispose()
         If addlife = True Then g.DrawImage(My.Resources.heart, New Rectangle(lifepos, My.Resources.heart.Size))
-        Dim gamescreen As New Bitmap(gamebox.Image.Width, gamebox.Image.Height)
+        Dim gamescreen As Bitmap
         If screen = 2 Then
             If lives > 0 Then
                 gamescreen = GetScore()
@@ -324,8 +331,11 @@ Public Class FiTS
             End If
         ElseIf screen = -1 Then
             gamescreen = lose()
+        Else
+            gamescreen = New Bitmap(gamebox.Image.Width, gamebox.Image.Height)
         End If
         g.DrawImage(gamescreen, New Rectangle(New Point(0, 0), gamescreen.Size))
+        gamescreen.Dispose()
         g.Dispose()
         ' The sound starts after the graphics are released. Because screen is now -1, it plays
         ' only once.
@@ -455,7 +465,7 @@ ContinualMissileLoop:
         ' the closing scroll closes the form at once.
         If screen = -3 Then ' è in pausa
             AnimateCloud.Enabled = True
-            addmissile.Enabled = True
+            addmissile.Enabled = lastmissile
             screen = lscreen '' torna allo schermo precedentemente figurato
             AnimateCloud.Enabled = movecloud
             DestroyMenu.Enabled = lastdestroy
@@ -463,6 +473,7 @@ ContinualMissileLoop:
             lscreen = screen
             movecloud = AnimateCloud.Enabled
             lastdestroy = DestroyMenu.Enabled
+            lastmissile = addmissile.Enabled
             screen = -3
             AnimateCloud.Enabled = False
             addmissile.Enabled = False

@@ -167,6 +167,19 @@ Public Class GameTests
         Assert.Equal(1000, Field(game, "addmissile").Interval)
     End Sub
 
+    ' Frames and cloud steps dispose of the full-size images they make; else the process would grow
+    ' by megabytes a frame, as nothing asks the collector for that unmanaged memory.
+    <Fact>
+    Public Sub FramesFreeTheirImages()
+        Play()
+        Dim before As Long = Process.GetCurrentProcess().WorkingSet64
+        For i = 1 To 100
+            Tick("AnimateCloud")
+            game.gamebox_Paint()
+        Next
+        Assert.InRange(Process.GetCurrentProcess().WorkingSet64 - before, Long.MinValue, 100000000L)
+    End Sub
+
     <Fact>
     Public Sub AShotBringsAMissileDown()
         Play()
