@@ -413,15 +413,13 @@ Public Class FiTS
     ''' moved if the plane image changes.
     ''' </summary>
     Public Function plane_collision(ByVal rect As Rectangle) As Boolean ' Questa funzione serve a confrontare l'oggetto con le parti dell'aereo
-        Dim output As Boolean = False
-        Dim cloud_body As Point = New Point(lastpos.X + 47, lastpos.Y + 58)
+        Dim plane_body As Point = New Point(lastpos.X + 47, lastpos.Y + 58)
         Dim plane_tail As Point = New Point(lastpos.X, lastpos.Y + 28)
         Dim head_section As Point = New Point(lastpos.X + 76, lastpos.Y)
         Dim main_cockpit As Point = New Point(lastpos.X + 139, lastpos.Y + 44)
-        Dim under_cloud_area As Point = New Point(lastpos.X + 71, lastpos.Y + 94)
-        Dim tetx As Point = New Point(lastpos.X + 139, lastpos.Y + 94)
-        If (New Rectangle(cloud_body, New Size(195, 35))).IntersectsWith(rect) Or (New Rectangle(plane_tail, New Size(47, 68))).IntersectsWith(rect) Or (New Rectangle(head_section, New Size(63, 58))).IntersectsWith(rect) Or (New Rectangle(main_cockpit, New Size(14, 14))).IntersectsWith(rect) Or (New Rectangle(under_cloud_area, New Size(68, 70))).IntersectsWith(rect) Or (New Rectangle(tetx, New Size(23, 23))).IntersectsWith(rect) Then output = True
-        Return output
+        Dim under_body_area As Point = New Point(lastpos.X + 71, lastpos.Y + 94)
+        Dim under_body_front As Point = New Point(lastpos.X + 139, lastpos.Y + 94)
+        Return (New Rectangle(plane_body, New Size(195, 35))).IntersectsWith(rect) Or (New Rectangle(plane_tail, New Size(47, 68))).IntersectsWith(rect) Or (New Rectangle(head_section, New Size(63, 58))).IntersectsWith(rect) Or (New Rectangle(main_cockpit, New Size(14, 14))).IntersectsWith(rect) Or (New Rectangle(under_body_area, New Size(68, 70))).IntersectsWith(rect) Or (New Rectangle(under_body_front, New Size(23, 23))).IntersectsWith(rect)
     End Function
     Public Sub collision()
         If addlife = True And plane_collision(New Rectangle(lifepos, My.Resources.heart.Size)) = True Then
