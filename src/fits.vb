@@ -430,7 +430,7 @@ Public Class FiTS
         ' Both loops run backwards so removals keep the remaining indices valid.
         For p As Integer = missiles.Count - 1 To 0 Step -1
             For f As Integer = fires.Count - 1 To 0 Step -1
-                If (New Rectangle(missiles(p), New Size(My.Resources.missile.Size))).IntersectsWith(New Rectangle(fires(f), New Size(My.Resources.fire.Size))) Then
+                If (New Rectangle(missiles(p), My.Resources.missile.Size)).IntersectsWith(New Rectangle(fires(f), My.Resources.fire.Size)) Then
                     fires.RemoveAt(f)
                     missiles.RemoveAt(p)
                     score = score + 15
@@ -442,7 +442,7 @@ Public Class FiTS
             Next
             ' No hits count while the plane blinks. On the last life the missile stays, and
             ' draw_plane switches to game over on the next frame.
-            If blink = False AndAlso plane_collision(New Rectangle(missiles(p), New Size(My.Resources.missile.Size))) = True Then
+            If blink = False AndAlso plane_collision(New Rectangle(missiles(p), My.Resources.missile.Size)) = True Then
                 lives = lives - 1
                 If lives > 0 Then
                     plane_blink()
