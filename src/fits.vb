@@ -437,7 +437,7 @@ Public Class FiTS
                     snd = 3
                     ' Missile p is already removed, so the jump skips the plane check that would
                     ' index it.
-                    GoTo ContinualMissileLoop
+                    GoTo NextMissile
                 End If
             Next
             ' No hits count while the plane blinks. On the last life the missile stays, and
@@ -453,7 +453,7 @@ Public Class FiTS
                     My.Computer.Audio.Play(My.Resources.explosion, AudioPlayMode.Background)
                 End If
             End If
-ContinualMissileLoop:
+NextMissile:
         Next
     End Sub
 #End Region
