@@ -187,10 +187,10 @@ Public Class FiTS
     Public Function lose() As Bitmap
         Dim textarea As New Bitmap(gamebox.Image.Width, gamebox.Image.Height)
         Dim og As Graphics = Graphics.FromImage(textarea)
-        ' x steps down the rows and y across the columns. The lines tile repeats every 150 px.
-        For x = 0 To gamebox.Image.Height Step 150
-            For y = 0 To gamebox.Image.Width Step 150
-                og.DrawImage(My.Resources.lines, New Rectangle(New Point(y, x), My.Resources.lines.Size))
+        ' The lines tile repeats every 150 px.
+        For y = 0 To gamebox.Image.Height Step 150
+            For x = 0 To gamebox.Image.Width Step 150
+                og.DrawImage(My.Resources.lines, New Rectangle(New Point(x, y), My.Resources.lines.Size))
             Next
         Next
         og.DrawString("Hai perso!", New Font(FFF_tusj.Families(0), 70), Brushes.White, New Point(150, 10))
