@@ -487,7 +487,7 @@ NextMissile:
         If screen = -1 Then
             ' Backspace removes the last character. On an empty name Remove(-1) throws, and the
             ' name stays empty.
-            If Asc(e.KeyChar) = 8 Then
+            If e.KeyChar = ControlChars.Back Then
                 Try
                     nome = nome.Remove(nome.Length - 1)
                 Catch
