@@ -61,8 +61,7 @@ Public Class FiTS
         If My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CurrentDirectory & "\scores.dat") = True Then
             Dim f As System.Runtime.Serialization.IFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
             f.Binder = New ScoresBinder()
-            Dim s As System.IO.Stream = Nothing
-            s = New System.IO.FileStream(My.Computer.FileSystem.CurrentDirectory & "\scores.dat", IO.FileMode.Open)
+            Dim s As System.IO.Stream = New System.IO.FileStream(My.Computer.FileSystem.CurrentDirectory & "\scores.dat", IO.FileMode.Open)
             Try
                 scores = CType(f.Deserialize(s), List(Of giocatore))
             Catch 'Se, per qualsiasi motivo, il file "scores.dat" viene danneggiato, "pulisce" la lista
