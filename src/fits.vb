@@ -39,7 +39,7 @@ Public Class FiTS
     ''' screen is 1 for the menu, 2 while playing, -1 on game over and name entry, -3 while paused.
     ''' lscreen holds the screen to return to after a pause.
     ''' </summary>
-    Private screen, lscreen, destroymenuvalue, onmenudestroyed, lives, score, lastval, incrementN, snd As Integer
+    Private screen, lscreen, destroymenuvalue, onmenudestroyed, lives, score, lastlifescore, incrementN, snd As Integer
     Private blink, lastisvisible, lastdestroy, lastmissile, movecloud, gunasnd, addlife As Boolean
     Private lastpos, lifepos As Point ' Ultima posizione dell'aereo e posizione degli elementi
     Private playbtnsize, infobtnsize As SizeF 'Dimensione del testo play per la navigazione e informazioni
@@ -155,7 +155,7 @@ Public Class FiTS
         My.Computer.Audio.Stop()
         lives = 3
         score = 0
-        lastval = 0
+        lastlifescore = 0
         nome = ""
         screen = 2
         addmissile.Interval = 5000
@@ -398,8 +398,8 @@ Public Class FiTS
     Private Sub add_missile()
         missiles.Add(New Point(gamebox.Image.Width, rand.Next(gamebox.Image.Height - My.Resources.missile.Height)))
         If addmissile.Interval > 1000 Then addmissile.Interval = addmissile.Interval - 200
-        If addlife = False And score - lastval >= 150 Then
-            lastval = score
+        If addlife = False And score - lastlifescore >= 150 Then
+            lastlifescore = score
             lifepos = New Point(rand.Next(gamebox.Image.Width - My.Resources.heart.Width), rand.Next(gamebox.Image.Height - My.Resources.heart.Height))
             addlife = True
             snd = 4
