@@ -461,7 +461,6 @@ NextMissile:
         ' Pausing saves the timers' states and resuming restores them. A pause that arrives during
         ' the closing scroll closes the form at once.
         If screen = -3 Then ' è in pausa
-            AnimateCloud.Enabled = True
             addmissile.Enabled = lastmissile
             screen = lscreen '' torna allo schermo precedentemente figurato
             AnimateCloud.Enabled = movecloud
